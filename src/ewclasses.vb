@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 '
 ' Base class of the page objects
 '

@@ -3,11 +3,6 @@
 ' with parameters, result sets, row counts and errors. Each statement runs in SQLite over a
 ' database file, with what SQLite lacks of T-SQL translated.
 ' Arguments: port, database file, then T-SQL files that are run when the file is new.
-Imports System.Globalization
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text.RegularExpressions
-Imports Microsoft.Data.Sqlite
 
 Module SqlServer
     Private DbPath As String
@@ -237,9 +232,15 @@ Module SqlServer
         out.Write(CUShort(r.FieldCount))
         Dim tds(r.FieldCount - 1) As Byte, size(r.FieldCount - 1) As Byte
         For i As Integer = 0 To r.FieldCount - 1
-            If types(i) Is Nothing Then types(i) = r.GetDataTypeName(i).ToUpperInvariant()
+            If types(i) Is Nothing Then ' No rows: the declared type, if any
+                Try
+                    types(i) = r.GetDataTypeName(i).ToUpperInvariant()
+                Catch ex As InvalidOperationException
+                    types(i) = ""
+                End Try
+            End If
             tds(i) = ColumnType(types(i))
-            size(i) = If(tds(i) = &H68, 1, If(tds(i) = &H26 AndAlso Not (types(i) = "INTEGER" OrElse types(i) = "BIGINT"), 4, 8))
+            size(i) = If(tds(i) = &H68, 1, If(tds(i) = &H26 AndAlso types(i) <> "BIGINT", 4, 8))
             out.Write(0)
             out.Write(CUShort(1))
             out.Write(tds(i))
