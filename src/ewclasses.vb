@@ -241,7 +241,7 @@ End Class
 Public Class cConnection
     Implements IDisposable
 
-    Public Conn As SqlConnection
+    Private Conn As SqlConnection
     Private TempDataReader As SqlDataReader
 
     Public Sub New()
