@@ -1102,7 +1102,7 @@ Partial Class ApplicationDetailsedit
                     ApplicationDetails.Sort.SetDbValue(RsNew, ApplicationDetails.Sort.CurrentValue, DBNull.Value, ApplicationDetails.Sort.ReadOnly)
 
                     ' Field Show
-                    ApplicationDetails.Show.SetDbValue(RsNew, If(ApplicationDetails.Show.CurrentValue <> "" AndAlso Not IsDBNull(ApplicationDetails.Show.CurrentValue), True, False), DBNull.Value, ApplicationDetails.Show.ReadOnly)
+                    ApplicationDetails.Show.SetDbValue(RsNew, ew_SameStr(ApplicationDetails.Show.CurrentValue, "1"), DBNull.Value, ApplicationDetails.Show.ReadOnly)
 
                     ' Field UserID_Edit
                     ApplicationDetails.UserID_Edit.DbValue = CurrentUserID()

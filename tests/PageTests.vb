@@ -60,6 +60,10 @@ Public Class PageTests
         Assert.InRange(CDate(row(6)), DateTime.Now.AddMinutes(-1), DateTime.Now)
         Assert.Equal("pic.png", CStr(row(7)))
         Assert.Contains("Update succeeded", Site.GetPage(c, "UserTypeadd.aspx"))
+
+        ' "No" posts "0", which hides the row
+        Site.PostEdit(c, id, Nothing, 0, "x_Show", "0")
+        Assert.Equal(0L, Site.Query("SELECT Show FROM ApplicationDetails WHERE DetailsID = " & id)(0))
     End Sub
 
     <Fact>
