@@ -1,5 +1,3 @@
-Imports System.Collections.Specialized
-
 Partial Class ApplicationDetailsedit
     Inherits AspNetMaker9_Travel_System_Centralized
 
@@ -37,7 +35,6 @@ Partial Class ApplicationDetailsedit
 
         ' Page Variables
         '
-        Private RsWrk As ArrayList
         ''' <summary>
         ''' Scratch state shared by every lookup in RenderRow; each lookup overwrites what the
         ''' previous one left.
@@ -46,10 +43,8 @@ Partial Class ApplicationDetailsedit
         Private sSqlWrk As String
         Private sWhereWrk As String
         Private sFilterWrk As String
-        Private arwrk() As String
         Private alwrk As ArrayList
         Private odwrk As OrderedDictionary
-        Private armultiwrk() As String
 
         ' Master/detail filters
         Public DbMasterFilter As String
@@ -263,7 +258,6 @@ Partial Class ApplicationDetailsedit
         ' Page Main
         '
         Public Sub Page_Main()
-            Dim sReturnUrl As String
 
             ' Load key from QueryString
             If ew_Get("DetailsID") <> "" Then
@@ -316,8 +310,7 @@ Partial Class ApplicationDetailsedit
                         SuccessMessage = Language.Phrase("UpdateSuccess") ' Update success
                         ' After a successful update the user goes back to the table's return URL,
                         ' carrying the success message in session.
-                        sReturnUrl = ApplicationDetails.ReturnUrl
-                        Page_Terminate(sReturnUrl) ' Return to caller
+                        Page_Terminate(ApplicationDetails.ReturnUrl) ' Return to caller
                     Else
                         ApplicationDetails.EventCancelled = True ' Event cancelled
                         Call RestoreFormValues() ' Restore form values if update failed
@@ -1026,7 +1019,6 @@ Partial Class ApplicationDetailsedit
         '
         Public Function EditRow() As Boolean
             Dim bUpdate As Boolean = False
-            Dim RsChk As Data.SqlClient.SqlDataReader = Nothing
             Dim RsEdit As Data.SqlClient.SqlDataReader = Nothing
             Dim RsOld As OrderedDictionary = Nothing
             Dim RsNew As OrderedDictionary = New OrderedDictionary()
